@@ -59,26 +59,26 @@ Public Class Form1
         'Load In Rayman Images
         Array.Resize(Rayman, 2)
         ' Image.FromFile throws if any file under Images is missing, so loading stops there.
-        Rayman(0) = Image.FromFile(Application.StartupPath & "\Images\RaymanL.png")
-        Rayman(1) = Image.FromFile(Application.StartupPath & "\Images\RaymanR.png")
+        Rayman(0) = Image.FromFile(Application.StartupPath & "/Images/RaymanL.png")
+        Rayman(1) = Image.FromFile(Application.StartupPath & "/Images/RaymanR.png")
 
         'Load In Music Land Images
         Array.Resize(MusicLand1, 9)
         For i = 0 To 8
-            MusicLand1(i) = Image.FromFile(Application.StartupPath & "\Images\Land\MusicLand1-" & (i + 1).ToString & ".png")
+            MusicLand1(i) = Image.FromFile(Application.StartupPath & "/Images/Land/MusicLand1-" & (i + 1).ToString & ".png")
         Next
         'Load In Recorder Images
         Array.Resize(Recorder1, 7)
         For i = 0 To 6
-            Recorder1(i) = Image.FromFile(Application.StartupPath & "\Images\Land\Recorder1-" & (i + 1).ToString & ".png")
+            Recorder1(i) = Image.FromFile(Application.StartupPath & "/Images/Land/Recorder1-" & (i + 1).ToString & ".png")
         Next
         'Load In Flute Tree Images
         Array.Resize(FluteTree1, 3)
         For i = 0 To 2
-            FluteTree1(i) = Image.FromFile(Application.StartupPath & "\Images\Land\FluteTree1-" & (i + 1).ToString & ".png")
+            FluteTree1(i) = Image.FromFile(Application.StartupPath & "/Images/Land/FluteTree1-" & (i + 1).ToString & ".png")
         Next
         'Load In Other Images
-        TrebleClef = Image.FromFile(Application.StartupPath & "\Images\Other\TrebleClef.png")
+        TrebleClef = Image.FromFile(Application.StartupPath & "/Images/Other/TrebleClef.png")
 
 
         'Add Background Images
@@ -102,10 +102,10 @@ Public Class Form1
         ListView3.LargeImageList.ImageSize = New Size(60, 60)
         ListView3.LargeImageList.ColorDepth = ColorDepth.Depth32Bit
         ListView3.Items.Add("Music Land 1")
-        ListView3.LargeImageList.Images.Add("Music Land 1", Image.FromFile(Application.StartupPath & "\Images\Land\MusicLand1-5.png"))
+        ListView3.LargeImageList.Images.Add("Music Land 1", Image.FromFile(Application.StartupPath & "/Images/Land/MusicLand1-5.png"))
         ListView3.Items(0).ImageKey = "Music Land 1"
         ListView3.Items.Add("Recorder 1")
-        ListView3.LargeImageList.Images.Add("Recorder 1", Image.FromFile(Application.StartupPath & "\Images\Land\Recorder1.png"))
+        ListView3.LargeImageList.Images.Add("Recorder 1", Image.FromFile(Application.StartupPath & "/Images/Land/Recorder1.png"))
         ListView3.Items(1).ImageKey = "Recorder 1"
 
         'Add Other Images
@@ -113,7 +113,7 @@ Public Class Form1
         ListView4.LargeImageList.ImageSize = New Size(60, 60)
         ListView4.LargeImageList.ColorDepth = ColorDepth.Depth32Bit
         ListView4.Items.Add("Treble Clef")
-        ListView4.LargeImageList.Images.Add("Treble Clef", Image.FromFile(Application.StartupPath & "\Images\Other\TrebleClef.png"))
+        ListView4.LargeImageList.Images.Add("Treble Clef", Image.FromFile(Application.StartupPath & "/Images/Other/TrebleClef.png"))
         ListView4.Items(0).ImageKey = "Treble Clef"
 
         'Add Pan Buttons
@@ -166,7 +166,7 @@ Public Class Form1
     ''' </summary>
     Private Sub AddBackground(name As String)
         ListView1.Items.Add(name)
-        ListView1.LargeImageList.Images.Add(name, Image.FromFile(Application.StartupPath & "\Images\Backgrounds\" & name.Replace(" ", "") & ".png"))
+        ListView1.LargeImageList.Images.Add(name, Image.FromFile(Application.StartupPath & "/Images/Backgrounds/" & name.Replace(" ", "") & ".png"))
         ListView1.Items(ListView1.Items.Count - 1).ImageKey = name
     End Sub
 
