@@ -155,6 +155,10 @@ Public Class Form1
         Overlay.Location = Placements(SelectedIndex).Picture.Location
         UpdatePropertiesLabel(SelectedIndex)
 
+        'Size the level frame from the size boxes, after the form's scaling has resized it
+        TextBox2_TextChanged(TextBox2, EventArgs.Empty)
+        TextBox3_TextChanged(TextBox3, EventArgs.Empty)
+
         'Start Timer
         Timer1.Interval = 10
         Timer1.Start()
@@ -692,7 +696,7 @@ Public Class Form1
     ''' <summary>
     ''' A MouseUp on any of these controls ends an add, move or drag.
     ''' </summary>
-    Private Sub Panel1_MouseUp(sender As Object, e As MouseEventArgs) Handles Panel1.MouseUp, PictureBox2.MouseUp, Overlay.MouseUp, MenuStrip1.MouseUp, ToolStrip1.MouseUp, Button1.MouseUp, Button2.MouseUp, Button3.MouseUp, Button4.MouseUp, ListView3.MouseUp, StatusStrip1.MouseUp
+    Private Sub Panel1_MouseUp(sender As Object, e As MouseEventArgs) Handles Panel1.MouseUp, PictureBox2.MouseUp, Overlay.MouseUp, MenuStrip1.MouseUp, ToolStrip1.MouseUp, Button1.MouseUp, Button2.MouseUp, Button3.MouseUp, Button4.MouseUp, ListView3.MouseUp, ListView4.MouseUp, StatusStrip1.MouseUp
         MouseReleased()
     End Sub
 
@@ -844,7 +848,7 @@ Public Class Form1
                 PictureBox2.Width = 482
             End If
         Else
-            PictureBox2.Width = 15000
+            PictureBox2.Width = 15002
         End If
     End Sub
     Private Sub TextBox3_TextChanged(sender As Object, e As EventArgs) Handles TextBox3.TextChanged
@@ -860,7 +864,7 @@ Public Class Form1
                 PictureBox2.Height = 274
             End If
         Else
-            PictureBox2.Height = 15000
+            PictureBox2.Height = 15002
         End If
     End Sub
     ''' <summary>
@@ -1395,11 +1399,11 @@ Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' Splits on CR only, then strips any CR or LF left in each piece, so CRLF text gives clean
-    ''' lines. Text using LF alone comes back as one line.
+    ''' Splits on CRLF, CR or LF alone, then strips any CR or LF left in each piece, so each gives
+    ''' clean lines.
     ''' </summary>
     Public Function SplitToLines(ByVal text As String) As String()
-        Dim lines() As String = text.Split(vbCr)
+        Dim lines() As String = text.Replace(vbCrLf, vbCr).Replace(vbLf, vbCr).Split(vbCr)
         For i As Integer = 0 To lines.Length - 1
             lines(i) = lines(i).Replace(vbCr, "").Replace(vbLf, "")
         Next

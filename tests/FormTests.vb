@@ -22,6 +22,8 @@ Public Class FormTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        ' Timer1 is not among the form's components, so it would go on ticking after Dispose.
+        GetV("Timer1").Stop()
         F.Dispose()
     End Sub
 
@@ -116,8 +118,11 @@ Public Class FormTests
                                Next
                            End Sub
         t.Start()
-        action()
-        t.Dispose()
+        Try
+            action()
+        Finally
+            t.Dispose()
+        End Try
         Return said
     End Function
     Private Function NewPath(name As String) As String
@@ -147,6 +152,8 @@ Public Class FormTests
         Assert.Equal({"Music 1"}, Texts("ListView1", True))
         Assert.Equal({"Music Land 1", "Recorder 1"}, Texts("ListView3"))
         Assert.Equal({"Treble Clef"}, Texts("ListView4"))
+        Assert.Equal(New Size(1002, 1002), GetV("PictureBox2").Size)
+        Assert.Equal(DefaultMap, Save())
     End Sub
 
     <Fact>
@@ -161,6 +168,7 @@ Public Class FormTests
 
     <Theory>
     <InlineData("ListView3", 1, "Recorder 1")>
+    <InlineData("ListView4", 0, "Treble Clef")>
     Public Sub DraggedItemFollowsThePointerUntilReleased(list As String, item As Integer, name As String)
         PointAt(300, 300)
         Run(list & "_ItemDrag", GetV(list), New ItemDragEventArgs(MouseButtons.Left, GetV(list).Items(item)))
@@ -356,6 +364,9 @@ Public Class FormTests
         GetV("TextBox3").Text = "5000"
         GetV("TextBox3").Text = "x"
         Assert.StartsWith("Name: My Level" & vbCrLf & "Author: Anonymous" & vbCrLf & vbCrLf & "Width: 480" & vbCrLf & "Height: 5000" & vbCrLf, Save())
+        GetV("TextBox2").Text = "20000"
+        GetV("TextBox3").Text = "20000"
+        Assert.Contains("Width: 15000" & vbCrLf & "Height: 15000" & vbCrLf, Save())
     End Sub
 
     <Fact>
@@ -386,6 +397,15 @@ Public Class FormTests
         Assert.Equal({1, 2}, {P(2).LockedIndex, P(2).LockedDisplacement})
         Assert.Equal(String.Join(vbCrLf, lines), Save())
         Assert.Equal(mapPath, GetV("SavePath"))
+    End Sub
+
+    <Fact>
+    Public Sub OpenReadsAMapWithLfLineEnds()
+        Dim mapPath As String = NewPath("lf.map")
+        File.WriteAllText(mapPath, "Name: Lf" & vbLf & "Author: Me" & vbLf & "Width: 2000" & vbLf & "TrebleClef: 700, 50" & vbLf)
+        Assert.Equal({"Open"}, Modal(Sub() Click("OpenToolStripMenuItem_Click"), mapPath))
+        Assert.Equal({"Rayman", "Treble Clef"}, Names())
+        Assert.StartsWith("Name: Lf" & vbCrLf & "Author: Me" & vbCrLf & vbCrLf & "Width: 2000" & vbCrLf, Save())
     End Sub
 
     <Fact>
