@@ -713,10 +713,11 @@ Public Class Form1
             SelectObject(sl)
         End If
     End Sub
+    ''' <summary>
+    ''' A notch goes to the focused control and then to each of its parents up to the form, so the
+    ''' form alone handles it, once.
+    ''' </summary>
     Private Sub Me_MouseWheel(sender As Object, e As MouseEventArgs) Handles Me.MouseWheel
-        MouseWheelSelect(e.Delta)
-    End Sub
-    Private Sub Panel1_MouseWheel(sender As Object, e As MouseEventArgs) Handles Panel1.MouseWheel, PictureBox2.MouseWheel, Overlay.MouseWheel, ListView1.MouseWheel, ListView2.MouseWheel, ListView3.MouseWheel, ListView4.MouseWheel, TabControl1.MouseWheel
         MouseWheelSelect(e.Delta)
     End Sub
 

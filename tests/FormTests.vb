@@ -15,8 +15,16 @@ Public Class FormTests
     Private ReadOnly F As New Form1
     Private ReadOnly Temp As String = Path.Combine(Path.GetTempPath(), "mapeditor-tests")
 
+    Shared Sub New()
+        ' The runner's exit watchdog is the first to use a delay, while Mono is already shutting
+        ' down; a class set up midway then aborts the run. One delay now sets those classes up.
+        Threading.Tasks.Task.Delay(1).Wait()
+    End Sub
+
     Public Sub New()
         Directory.CreateDirectory(Temp)
+        F.StartPosition = FormStartPosition.Manual
+        F.Location = Point.Empty
         F.Show()
         Application.DoEvents()
     End Sub
@@ -187,7 +195,16 @@ Public Class FormTests
     Public Sub WheelSelectsOneIndexANotchWithinTheList()
         Drop("ListView3", 0, 300, 300)
         Drop("ListView3", 0, 400, 300)
-        Run("MouseWheelSelect", -120)
+        ' A click on a list item gives it the focus, and the host hands the wheel to it and each parent.
+        Dim list As ListView = GetV("ListView3")
+        GetV("TabControl1").SelectedIndex = 2
+        Application.DoEvents()
+        Dim item As Point = list.PointToScreen(list.Items(0).Bounds.Location + New Size(5, 5))
+        Process.Start(New ProcessStartInfo("xdotool", "search --name """ & F.Text & """ windowfocus mousemove " & item.X & " " & item.Y & " click 1 click 5") With {.UseShellExecute = False}).WaitForExit()
+        For i = 1 To 30
+            Threading.Thread.Sleep(10)
+            Application.DoEvents()
+        Next
         Assert.Equal("Selected Index: 1", GetV("Label1").Text)
         Run("MouseWheelSelect", -360)
         Assert.Equal(0, GetV("SelectedIndex"))
