@@ -823,10 +823,16 @@ Public Class Form1
                     End If
                 Next
             End If
+            ' The bars lie inside the overlay, so its own cursor marks them. Mono keeps Cursor.Current,
+            ' which Overlay_MouseDown and MouseMove set, until it is set again: off every bar both
+            ' are given back, once.
             If MouseOverDragBar = 1 Then
-                Cursor.Current = Cursors.VSplit
+                Overlay.Cursor = Cursors.VSplit
             ElseIf MouseOverDragBar = 2 Then
-                Cursor.Current = Cursors.HSplit
+                Overlay.Cursor = Cursors.HSplit
+            ElseIf Overlay.Cursor IsNot Cursors.Default Then
+                Overlay.Cursor = Cursors.Default
+                Cursor.Current = Nothing
             End If
         End If
     End Sub

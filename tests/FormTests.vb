@@ -450,10 +450,15 @@ Public Class FormTests
         Dim o As Point = GetV("Overlay").Location
         PointAt(o.X + 222, o.Y + 50)
         Run("Timer2_Tick", Nothing, EventArgs.Empty)
-        Assert.Equal(Cursors.VSplit, Cursor.Current)
+        Assert.Equal(Cursors.VSplit, GetV("Overlay").Cursor)
         PointAt(o.X + 50, o.Y + 110)
         Run("Timer2_Tick", Nothing, EventArgs.Empty)
+        Assert.Equal(Cursors.HSplit, GetV("Overlay").Cursor)
+        Run("Overlay_MouseMove", GetV("Overlay"), New MouseEventArgs(MouseButtons.None, 0, 0, 0, 0))
         Assert.Equal(Cursors.HSplit, Cursor.Current)
+        PointAt(o.X + 50, o.Y + 150)
+        Run("Timer2_Tick", Nothing, EventArgs.Empty)
+        Assert.Equal({Cursors.Default, Cursors.Default}, {GetV("Overlay").Cursor, Cursor.Current})
     End Sub
 
     <Fact>
