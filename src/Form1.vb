@@ -398,6 +398,7 @@ Public Class Form1
         Dim NewImage As New Bitmap(Placements(index).Picture.Image.Width, Placements(index).Picture.Image.Height)
         Overlay.Size = Placements(index).Picture.Size
         Dim NewGraphic As Graphics = Graphics.FromImage(NewImage)
+        Dim DragBarPen As New Pen(Color.DarkCyan, 2)
         NewGraphic.DrawImage(Placements(index).Picture.Image, New Point(0, 0))
         NewGraphic.DrawLine(Pens.Black, 0, 0, Overlay.Width - 1, 0)
         NewGraphic.DrawLine(Pens.Black, 0, 0, 0, Overlay.Height - 1)
@@ -408,9 +409,9 @@ Public Class Form1
             Array.Resize(DragXSize, 1)
             Array.Resize(DragYSize, 1)
             DragXSize(0) = Overlay.Width - 2
-            NewGraphic.DrawLine(New Pen(Color.DarkCyan, 2), Overlay.Width - 2, 0, Overlay.Width - 2, Overlay.Height - 1)
+            NewGraphic.DrawLine(DragBarPen, Overlay.Width - 2, 0, Overlay.Width - 2, Overlay.Height - 1)
             DragYSize(0) = Overlay.Height - 2
-            NewGraphic.DrawLine(New Pen(Color.DarkCyan, 2), 0, Overlay.Height - 2, Overlay.Width - 1, Overlay.Height - 2)
+            NewGraphic.DrawLine(DragBarPen, 0, Overlay.Height - 2, Overlay.Width - 1, Overlay.Height - 2)
         ElseIf Placements(index).Name = "Recorder 1" Then
             Array.Resize(DragXSize, 0)
             Array.Resize(DragYSize, Placements(index).SizeY.Length)
@@ -424,21 +425,24 @@ Public Class Form1
             For i = 0 To DragYSize.Length - 1
                 temp += Recorder1(1).Height * Placements(index).SizeY(i)
                 DragYSize(i) = temp - 2
-                NewGraphic.DrawLine(New Pen(Color.DarkCyan, 2), 0, temp - 2, Overlay.Width - 1, temp - 2)
+                NewGraphic.DrawLine(DragBarPen, 0, temp - 2, Overlay.Width - 1, temp - 2)
                 temp += Recorder1(2).Height + Recorder1(4).Height
             Next
         ElseIf Placements(index).Name = "Flute Tree 1" Then
             Array.Resize(DragXSize, 0)
             Array.Resize(DragYSize, 1)
             DragYSize(0) = FluteTree1(0).Height - 2
-            NewGraphic.DrawLine(New Pen(Color.DarkCyan, 2), 0, FluteTree1(0).Height - 2, FluteTree1(0).Width - 1, FluteTree1(0).Height - 2)
+            NewGraphic.DrawLine(DragBarPen, 0, FluteTree1(0).Height - 2, FluteTree1(0).Width - 1, FluteTree1(0).Height - 2)
         Else
             Array.Resize(DragXSize, 0)
             Array.Resize(DragYSize, 0)
         End If
         NewGraphic.Dispose()
         NewGraphic = Nothing
+        DragBarPen.Dispose()
+        Dim OldImage As Image = Overlay.Image
         Overlay.Image = NewImage
+        If OldImage IsNot Nothing Then OldImage.Dispose()
         Overlay.Location = Placements(index).Picture.Location
 
         TheMenu.Items.Clear()
@@ -553,7 +557,9 @@ Public Class Form1
     End Sub
     Private Sub UpdateAfterDrag()
         Dim NewImage As Bitmap = DrawImage(SelectedIndex)
+        Dim OldImage As Image = Placements(SelectedIndex).Picture.Image
         Placements(SelectedIndex).Picture.Image = NewImage
+        OldImage.Dispose()
         Placements(SelectedIndex).Picture.Size = NewImage.Size
         SelectObject(SelectedIndex)
     End Sub
@@ -1310,7 +1316,7 @@ Public Class Form1
                         Do While Placements(y).Picture.Location.Y - val >= Placements(z).Picture.Location.Y
                             If Placements(y).Name = "Music Land 1" And Placements(y).Picture.Location.Y - val = Placements(z).Picture.Location.Y Then
                                 Dim v As Integer = 85
-                                Do While v < 1000
+                                Do While v < Placements(y).Picture.Width
                                     If Placements(y).Picture.Location.X + v = Placements(z).Picture.Location.X Then
                                         foundindex = y
                                         ' v is 85 plus a whole number of column widths, so this

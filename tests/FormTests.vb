@@ -405,13 +405,14 @@ Public Class FormTests
     <Fact>
     Public Sub OpenRebuildsTheLevelAndReportsWhatItCannotLoad()
         Dim lines() As String = {"Name: Open Test", "Author: Someone", "", "Width: 2000", "Height: 800", "Background: Jungle2", "", "Start Location: 10, 20", "Direction: Left", "",
-            "MusicLand1: 100, 300, 8, 1", "FluteTree1: 249, 111, 1", "Recorder1: 500, 100, 0, 3, 2, 1, 0, 2", "TrebleClef: 700, 50", ""}
+            "MusicLand1: 100, 300, 8, 1", "FluteTree1: 249, 111, 1", "Recorder1: 500, 100, 0, 3, 2, 1, 0, 2", "TrebleClef: 700, 50",
+            "MusicLand1: 100, 600, 40, 1", "FluteTree1: 1145, 411, 1", ""}
         Dim mapPath As String = NewPath("level.map")
         File.WriteAllText(mapPath, String.Join(vbCrLf, lines) & "FluteTree1: 250, 111, 1" & vbCrLf & "Recorder1: 1, x, 0")
         Assert.Equal({"Open", "Error: Recorder 1: Unable to load. Please check that the values are numeric.",
                       "Error: Flute Tree 1: Unable to load. Could not determine the land that it is connected to."}, Modal(Sub() Click("ToolStripButton2_Click"), mapPath))
-        Assert.Equal({"Rayman", "Music Land 1", "Flute Tree 1", "Recorder 1", "Treble Clef"}, Names())
-        Assert.Equal({1, 2}, {P(2).LockedIndex, P(2).LockedDisplacement})
+        Assert.Equal({"Rayman", "Music Land 1", "Flute Tree 1", "Recorder 1", "Treble Clef", "Music Land 1", "Flute Tree 1"}, Names())
+        Assert.Equal({1, 2, 5, 30}, {P(2).LockedIndex, P(2).LockedDisplacement, P(6).LockedIndex, P(6).LockedDisplacement})
         Assert.Equal(String.Join(vbCrLf, lines), Save())
         Assert.Equal(mapPath, GetV("SavePath"))
     End Sub
