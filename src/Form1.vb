@@ -442,7 +442,9 @@ Public Class Form1
         DragBarPen.Dispose()
         Dim OldImage As Image = Overlay.Image
         Overlay.Image = NewImage
-        If OldImage IsNot Nothing Then OldImage.Dispose()
+        If OldImage IsNot Nothing Then
+            OldImage.Dispose()
+        End If
         Overlay.Location = Placements(index).Picture.Location
 
         TheMenu.Items.Clear()
