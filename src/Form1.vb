@@ -1255,10 +1255,8 @@ Public Class Form1
                 Try
                     Dim _Displacementx As Integer = CInt(strs(0))
                     Dim _Displacementy As Integer = CInt(strs(1))
-                    ' _Sizey carries the ridge flag and _Ridgey the end type, in the order
-                    ' SaveFile writes them.
-                    Dim _Sizey As Integer = CInt(strs(2))
-                    Dim _Ridgey As Integer = CInt(strs(3))
+                    Dim _HasRidge As Integer = CInt(strs(2))
+                    Dim _EndType As Integer = CInt(strs(3))
                     Dim _Bumpsy As Integer = CInt(strs(4))
                     Dim BumpsArr() As Integer = {}
                     ' The stored count is segments minus one, so count + 1 values are read
@@ -1267,7 +1265,7 @@ Public Class Form1
                         Array.Resize(BumpsArr, BumpsArr.Length + 1)
                         BumpsArr(BumpsArr.Length - 1) = CInt(strs(5 + y))
                     Next
-                    NewPlacement(False, "Recorder 1", , BumpsArr, _Sizey, _Ridgey)
+                    NewPlacement(False, "Recorder 1", , BumpsArr, _HasRidge, _EndType)
                     Placements(Placements.Length - 1).Picture.Location = New Point(PictureBox1.Location.X + _Displacementx, PictureBox1.Location.Y + _Displacementy)
                     Overlay.Location = Placements(Placements.Length - 1).Picture.Location
                     UpdatePropertiesLabel(SelectedIndex)
